@@ -369,6 +369,8 @@ Public Class frmMain
 
     Private Sub TopMostToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TopMostToolStripMenuItem.Click
         My.Settings.TopMost = Not My.Settings.TopMost
+        ' Mono's binding doesn't follow the setting's PropertyChanged, so the form is set too.
+        Me.TopMost = My.Settings.TopMost
     End Sub
 
     Private Sub QualityToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles QualityToolStripMenuItem.Click
