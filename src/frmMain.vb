@@ -16,6 +16,8 @@ Public Class frmMain
     Private MeIcon As Icon = Icon.ExtractAssociatedIcon(Environment.GetCommandLineArgs()(0))
 
     Private Sub MyBase_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        ' Mono scales the form by its own font and regrows it when the bound Location is applied.
+        Me.ClientSize = New Size(155, 30)
         Dim possiblePP As List(Of Process) = listProcesses()
         ' An alt is chosen automatically only when exactly one client is found; otherwise the menu
         ' must be used.

@@ -32,6 +32,7 @@ Public Class FrmMainTests
         Using f = ShowMain()
             Assert.Equal("GiantHealthBar", f.Text)
             Assert.Equal(FormBorderStyle.None, f.FormBorderStyle)
+            Assert.Equal(New Size(155, 30), f.ClientSize)
             Assert.Equal({"Select Alt", "Settings", "Quit"}, f.ctMenu.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text))
             Assert.All(f.ctMenu.Items.Cast(Of ToolStripItem), Sub(i) Assert.NotNull(i.Image))
         End Using
@@ -140,7 +141,9 @@ Public Class FrmMainTests
 
     <Fact>
     Public Sub QuitEndsTheProgramAndItsSettingsAreReadOnTheNextStart()
-        Dim before As Boolean = GHB.My.Settings.TopMost
+        ' Earlier tests leave unsaved changes: start from what the last run saved.
+        Dim before As Boolean = New GHB.My.MySettings().TopMost
+        GHB.My.Settings.TopMost = before
         Dim steps As New Timer() With {.Interval = 200, .Enabled = True}
         AddHandler steps.Tick, Sub()
                                    steps.Stop()
