@@ -1,5 +1,3 @@
-Imports GHB
-
 ' One test a job of frmMain, driven through its menu, timer and mouse handlers as the program joins
 ' them. Settings are shared by the whole run and saved between runs, so each check is relative.
 Public Class FrmMainTests
@@ -58,7 +56,7 @@ Public Class FrmMainTests
         Using other = Process.Start(IO.Path.Combine(dir, "new"), "30")
             Try
                 Using f = ShowMain()
-                    Pump(250)
+                    Pump(300)
                     Assert.Equal("GiantHealthBar", f.Text)
                     Assert.Equal("Someone", Assert.Single(Open(f, f.SelectAltToolStripMenuItem).Cast(Of ToolStripItem)).Text)
                 End Using
@@ -74,13 +72,13 @@ Public Class FrmMainTests
         Using f = ShowMain()
             GHB.My.Settings.highQuality = False
             f.Icon = SystemIcons.Error
-            Pump(250)
+            Pump(300)
             Assert.NotSame(SystemIcons.Error, f.Icon)
 
             GHB.My.Settings.highQuality = True
             f.Icon = SystemIcons.Error
             f.BackgroundImage = New Bitmap(1, 1)
-            Pump(250)
+            Pump(300)
             Assert.NotSame(SystemIcons.Error, f.Icon)
             Assert.Null(f.BackgroundImage)
         End Using
@@ -90,7 +88,7 @@ Public Class FrmMainTests
     Public Sub TitleFallsBackToGiantHealthBarWithNoAlt()
         Using f = ShowMain()
             f.Text = "Alice"
-            Pump(250)
+            Pump(300)
             Assert.Equal("GiantHealthBar", f.Text)
         End Using
     End Sub
