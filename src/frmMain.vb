@@ -11,7 +11,6 @@ Public Class frmMain
     Public MoveForm As Boolean
     Public MoveForm_MousePosition As Point
     Private thumb As IntPtr = IntPtr.Zero
-    Private rows As Integer = 3
     Private paneOpen As Boolean = False
     Private MeIcon As Icon = Icon.ExtractAssociatedIcon(Environment.GetCommandLineArgs()(0))
 
@@ -40,6 +39,8 @@ Public Class frmMain
         End If
         If AltPP IsNot Nothing Then
             setupThumb()
+        Else
+            DwmUnregisterThumbnail(thumb)
         End If
     End Sub
 
@@ -182,7 +183,8 @@ Public Class frmMain
     Private Async Sub updBar()
         Dim result As Bitmap = Nothing
         ' The capture and the pixel scan run off the UI thread. updBar is Async Sub and is not
-        ' awaited, so a later tick can start another scan before this one finishes.
+        ' awaited, so a later tick can start another scan before this one finishes; each scan
+        ' keeps its own rows.
         Await Task.Run(Sub() result = getHealthbar())
 
         If result IsNot Nothing Then
@@ -226,6 +228,7 @@ Public Class frmMain
             result?.Dispose()
         Else
             DwmUnregisterThumbnail(thumb)
+            Me.BackgroundImage?.Dispose()
             Me.BackgroundImage = result
         End If
     End Sub
@@ -284,16 +287,17 @@ Public Class frmMain
     ''' <summary>
     ''' Samples up to three 25-pixel rows starting at (388,205) and scales the usable rows to width
     ''' x height. With the defaults, 25x3 becomes 75x15, which is 3x wide and 5x tall. This runs on
-    ''' a worker thread from updBar, so the writes to rows and paneOpen happen off the UI thread.
+    ''' a worker thread from updBar, so the write to paneOpen happens off the UI thread.
     ''' </summary>
     Public Function getHealthbar(Optional ByVal width As Integer = 75, Optional ByVal height As Integer = 15) As Bitmap
         Dim bmp As Bitmap
         bmp = New Bitmap(width, height)
-        ' rows is a field, so it must be reset to 3 on every call before rows are subtracted.
-        Me.rows = 3
+        Dim rows As Integer = 3
         Using memoryGraphics As Graphics = Graphics.FromImage(bmp)
             Using screen As Bitmap = getClientBitmap()
                 If screen Is Nothing Then
+                    memoryGraphics.Dispose()
+                    bmp.Dispose()
                     Return Nothing
                 End If
 
@@ -334,10 +338,10 @@ Public Class frmMain
                         End If
 
                     Next
-                    ' Each rejected row shrinks the copied height by one, so only rows above the
-                    ' first rejected ones are meant to survive.
+                    ' The copied height ends at the first rejected row, so only the rows above it
+                    ' survive.
                     If nonBlackPxls >= 5 Or black = 25 Then
-                        rows -= 1
+                        rows = Math.Min(rows, j)
                     End If
                 Next
 
