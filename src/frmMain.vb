@@ -30,10 +30,10 @@ Public Class frmMain
     Private Sub SelectAlt_Click(sender As ToolStripMenuItem, e As EventArgs) Handles SomeoneToolStripMenuItem.Click
         AltPP = Nothing
         If sender.Text IsNot "Someone" Then
-            For Each vPP As Process In listProcesses()
+            For Each client As Process In listProcesses()
                 ' A menu entry's text must match the start of the window title, followed by " - ".
-                If vPP.MainWindowTitle.StartsWith(sender.Text + " - ") Then
-                    AltPP = vPP
+                If client.MainWindowTitle.StartsWith(sender.Text + " - ") Then
+                    AltPP = client
                 End If
             Next
         End If
@@ -50,18 +50,18 @@ Public Class frmMain
         Dim someoneChecked As Boolean = True
         AddHandler someoneItem.Click, AddressOf SelectAlt_Click
         SelectAltToolStripMenuItem.DropDownItems.Add(someoneItem)
-        For Each vPP As Process In listProcesses().OrderBy(Function(p) p.MainWindowTitle)
-            Dim v2TSI = New ToolStripMenuItem(vPP.Name())
-            AddHandler v2TSI.Click, AddressOf SelectAlt_Click
-            SelectAltToolStripMenuItem.DropDownItems.Add(v2TSI)
+        For Each client As Process In listProcesses().OrderBy(Function(p) p.MainWindowTitle)
+            Dim clientItem = New ToolStripMenuItem(client.Name())
+            AddHandler clientItem.Click, AddressOf SelectAlt_Click
+            SelectAltToolStripMenuItem.DropDownItems.Add(clientItem)
 
-            v2TSI.Image = vPP.GetIcon(False)?.ToBitmap()
+            clientItem.Image = client.GetIcon(False)?.ToBitmap()
 
-            If vPP.Id = AltPP?.Id Then
-                v2TSI.Checked = True
+            If client.Id = AltPP?.Id Then
+                clientItem.Checked = True
                 someoneChecked = False
             Else
-                v2TSI.Checked = False
+                clientItem.Checked = False
             End If
         Next
         someoneItem.Checked = someoneChecked
@@ -302,10 +302,10 @@ Public Class frmMain
                 End If
 
                 Dim x As Integer = 388
-                Dim nonBlackPxls As Integer
+                Dim invalidPxls As Integer
                 Dim black As Integer = 0
                 For j = 0 To 2
-                    nonBlackPxls = 0
+                    invalidPxls = 0
                     black = 0
                     For i = 0 To 24
                         Dim col = screen.GetPixel(x + i, 205 + j).ToArgb()
@@ -315,14 +315,14 @@ Public Class frmMain
                         End If
 
                         If Not validColors.Contains(col) Then
-                            nonBlackPxls += 1
+                            invalidPxls += 1
                         End If
                         If j = 0 Then
                             ' Only row 0 decides this. More than one pixel outside validColors, or
                             ' a fully black row, moves sampling 110 px right (388 to 498) and ends
                             ' row 0 early without dropping it. Rows 1 and 2 are then read at the
                             ' shifted x.
-                            If nonBlackPxls > 1 Or black = 25 Then
+                            If invalidPxls > 1 Or black = 25 Then
                                 paneOpen = True
                                 black = 0
                                 x += 110
@@ -333,14 +333,14 @@ Public Class frmMain
                         End If
                         ' Five pixels outside validColors are enough to discard the row, so the
                         ' rest of it is not scanned.
-                        If nonBlackPxls >= 5 Then
+                        If invalidPxls >= 5 Then
                             Exit For
                         End If
 
                     Next
                     ' The copied height ends at the first rejected row, so only the rows above it
                     ' survive.
-                    If nonBlackPxls >= 5 Or black = 25 Then
+                    If invalidPxls >= 5 Or black = 25 Then
                         rows = Math.Min(rows, j)
                     End If
                 Next
