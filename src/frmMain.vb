@@ -116,7 +116,7 @@ Public Class frmMain
     Public Declare Function DwmUnregisterThumbnail Lib "dwmapi.dll" (ByVal Thumb As IntPtr) As Integer
 #End Region
 
-    Public Function GetWindowClass(hwnd As Long) As String
+    Public Function GetWindowClass(hwnd As IntPtr) As String
         Dim lpClassName As New StringBuilder("", 256)
         GetClassName(hwnd, lpClassName, 256)
         Return lpClassName.ToString()
@@ -159,7 +159,7 @@ Public Class frmMain
                 Or DwmThumbnailFlags.DWM_TNP_OPACITY _
                 Or DwmThumbnailFlags.DWM_TNP_VISIBLE _
                 Or DwmThumbnailFlags.DWM_TNP_SOURCECLIENTAREAONLY
-            props.opacity = CByte(255)
+            props.opacity = 255
             props.fVisible = True
             ' Rectangle's x, y, width, height fields are marshalled as the RECT left, top, right,
             ' bottom. So this is the 25x3 area from (388,205) to (413,208), which matches the area
@@ -217,7 +217,7 @@ Public Class frmMain
                 Or DwmThumbnailFlags.DWM_TNP_OPACITY _
                 Or DwmThumbnailFlags.DWM_TNP_VISIBLE _
                 Or DwmThumbnailFlags.DWM_TNP_SOURCECLIENTAREAONLY
-            props.opacity = CByte(255)
+            props.opacity = 255
             props.fVisible = True
             props.rcSource = New Rectangle(388, 205, 413, 208)
             props.rcDestination = New Rectangle(0, 0, Me.Width, Me.Height)
@@ -263,8 +263,7 @@ Public Class frmMain
                 Return Nothing
             End If
 
-            Dim bmp As Bitmap
-            bmp = New Bitmap(rc.Width, rc.Height)
+            Dim bmp As New Bitmap(rc.Width, rc.Height)
 
             Using memoryGraphics As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(bmp)
                 Dim dc As IntPtr
@@ -290,8 +289,7 @@ Public Class frmMain
     ''' a worker thread from updBar, so the write to paneOpen happens off the UI thread.
     ''' </summary>
     Public Function getHealthbar(Optional ByVal width As Integer = 75, Optional ByVal height As Integer = 15) As Bitmap
-        Dim bmp As Bitmap
-        bmp = New Bitmap(width, height)
+        Dim bmp As New Bitmap(width, height)
         Dim rows As Integer = 3
         Using memoryGraphics As Graphics = Graphics.FromImage(bmp)
             Using screen As Bitmap = getClientBitmap()
