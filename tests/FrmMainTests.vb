@@ -1,4 +1,4 @@
-' One test a job of frmMain, driven through its menu, timer and mouse handlers as the program joins
+' Tests of frmMain, driven through its menu, timer and mouse handlers as the program joins
 ' them. Settings are shared by the whole run and saved between runs, so each check is relative.
 Public Class FrmMainTests
 
